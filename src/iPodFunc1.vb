@@ -247,7 +247,7 @@ Module iPodFunc1
         End If
 
         FindHead_Word = 0
-        For i = Start_pos To upb - 1
+        For i = Start_pos To upb - 3
             If AlldataArray(i) = H_word1 AndAlso AlldataArray(i + 1) = H_word2 And AlldataArray(i + 2) = H_word3 And AlldataArray(i + 3) = H_word4 Then
                 FindHead_Word = i
                 Exit For
