@@ -20,11 +20,13 @@ Friend Module MainWindow
     Public Function NewWorkFolder(Optional ByVal iPodFolder As String = Nothing) As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), "ipodtest-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
-        If iPodFolder IsNot Nothing Then
-            Process.Start("ln", "-s """ & iPodFolder & """ """ & Path.Combine(folder, "E:") & """").WaitForExit()
-        End If
+        If iPodFolder IsNot Nothing Then LinkDriveE(folder, iPodFolder)
         Return folder
     End Function
+
+    Public Sub LinkDriveE(ByVal workFolder As String, ByVal iPodFolder As String)
+        Process.Start("ln", "-s """ & iPodFolder & """ """ & Path.Combine(workFolder, "E:") & """").WaitForExit()
+    End Sub
 
     ''' <summary>
     ''' A new folder named IPOD that holds only the given iTunes database.
@@ -78,18 +80,10 @@ Friend Module MainWindow
     End Function
 
     Public Function RowTexts(ByVal item As ListViewItem) As String()
-        Dim texts As New List(Of String)
-        For Each subItem As ListViewItem.ListViewSubItem In item.SubItems
-            texts.Add(subItem.Text)
-        Next
-        Return texts.ToArray()
+        Return item.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(subItem) subItem.Text).ToArray()
     End Function
 
     Public Function CheckedTitles(ByVal window As iPodSmartBK1) As String()
-        Dim titles As New List(Of String)
-        For Each item As ListViewItem In window.TrackListView.CheckedItems
-            titles.Add(item.Text)
-        Next
-        Return titles.ToArray()
+        Return window.TrackListView.CheckedItems.Cast(Of ListViewItem)().Select(Function(item) item.Text).ToArray()
     End Function
 End Module

@@ -14,7 +14,7 @@ Public Class iPodListTests
             Assert.Equal("No iPod was found.", window.StatusLabel.Text)
             Assert.Equal(0, window.iPodListView.Items.Count)
 
-            Process.Start("ln", "-s """ & StandIniPod & """ """ & Path.Combine(workFolder, "E:") & """").WaitForExit()
+            LinkDriveE(workFolder, StandIniPod)
             window.RefreshButton.PerformClick()
             Assert.Equal({"E", "IPOD", "19"}, RowTexts(window.iPodListView.Items(0)))
         End Using
