@@ -26,7 +26,7 @@ Public Class FileSystemObject
         Return Mid(IO.Path.GetExtension(LocalPath(Path)), 2)
     End Function
 
-    Public Sub CopyFile(ByVal Source As String, ByVal Destination As String, Optional ByVal OverWriteFiles As Boolean = True)
+    Public Sub CopyFile(ByVal Source As String, ByVal Destination As String, ByVal OverWriteFiles As Boolean)
         IO.File.Copy(LocalPath(Source), LocalPath(Destination), OverWriteFiles)
     End Sub
 
@@ -34,7 +34,7 @@ Public Class FileSystemObject
         Return New File(LocalPath(FilePath))
     End Function
 
-    Friend Shared Function LocalPath(ByVal Path As String) As String
+    Private Shared Function LocalPath(ByVal Path As String) As String
         Return Replace(Path, "\", "/")
     End Function
 End Class
