@@ -431,8 +431,8 @@ Module iPodFunc1
 
         ' Seeds Rnd from the system timer so rename suffixes differ between runs.
         Randomize()
-        ' Returns the destination path chosen, or "" when the copy is skipped or refused by the
-        ' trial limit.
+        ' Returns the destination path chosen, or "" when the copy is skipped, refused by the
+        ' trial limit or fails.
         CopyiPodFile = ""
         On Error Resume Next
         Err.Number = 0
@@ -460,6 +460,9 @@ Module iPodFunc1
                             CopyiPodFile = ""
                         End If
                     End If
+                    If Err.Number <> 0 Then
+                        CopyiPodFile = ""
+                    End If
                 Case 2
                     ' The suffix is a random number from 1 to 10000, as in "Song_4821.mp3". Names
                     ' are redrawn until one is unused.
@@ -479,6 +482,9 @@ Module iPodFunc1
                             CopyiPodFile = ""
                         End If
                     End If
+                    If Err.Number <> 0 Then
+                        CopyiPodFile = ""
+                    End If
                     If TryVersion Then
                         i = GetTrialNum(TrialRegKeyStr, TrialSubKey) + 1
                         PutTrialNum(TrialRegKeyStr, TrialSubKey, i)
@@ -495,6 +501,9 @@ Module iPodFunc1
                 Else
                     CopyiPodFile = ""
                 End If
+            End If
+            If Err.Number <> 0 Then
+                CopyiPodFile = ""
             End If
 
             ' The counter is raised after every trial attempt in this branch, whether or not the

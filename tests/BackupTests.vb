@@ -33,6 +33,18 @@ Public Class BackupTests
     End Sub
 
     <Fact>
+    Public Sub ATrackWhoseFileIsMissingIsNotCountedAsCopied()
+        Dim folder As String = NewWorkFolder(), iPodFolder As String = NewiPodFolder(File.ReadAllBytes(Path.Combine(StandIniPod, "iPod_Control", "iTunes", "itunesdb")))
+        Using window As iPodSmartBK1 = MainWindow.Open(NewWorkFolder(iPodFolder))
+            window.iPodListView.Items(0).Selected = True
+            window.TrackListView.Items(0).Checked = True
+            Assert.Equal("0 copied, 1 skipped.", BackUp(window, folder, 1))
+            Assert.Equal("Skipped: Morning Light", window.ResultListBox.Items(0))
+        End Using
+        Assert.Empty(Directory.GetFiles(folder))
+    End Sub
+
+    <Fact>
     Public Sub SkipsOverwritesOrRenamesAFileThatExists()
         Dim folder As String = NewWorkFolder(), existing As String = Path.Combine(folder, "Morning Light.mp3")
         File.WriteAllText(existing, "older")
