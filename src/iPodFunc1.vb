@@ -262,10 +262,10 @@ Module iPodFunc1
         ' Reset to one empty entry first so no entries from an earlier device remain.
         ReDim iPodFileList(0)
         Dim tempArray(0) As Byte
-        Dim mhbdPos As Long
-        mhbdPos = FindHead_Word(&H6D, &H68, &H6C, &H74, 1, iPodiTuneDBMemo)
+        Dim mhltPos As Long
+        mhltPos = FindHead_Word(&H6D, &H68, &H6C, &H74, 1, iPodiTuneDBMemo)
         ' The track count sits 8 bytes past the list header.
-        numberOfFile = CLng(Val(ReadiTunesDBByteFormMemeo(iPodiTuneDBMemo, 1, mhbdPos + 8, 4)))
+        numberOfFile = CLng(Val(ReadiTunesDBByteFormMemeo(iPodiTuneDBMemo, 1, mhltPos + 8, 4)))
         If numberOfFile <= 0 Then
             fail = False
         End If
@@ -279,7 +279,7 @@ Module iPodFunc1
 
         ' All record start positions are found first, each search beginning one byte past the
         ' previous match.
-        Filehead(0) = FindHead_Word(&H6D, &H68, &H69, &H74, mhbdPos, iPodiTuneDBMemo)
+        Filehead(0) = FindHead_Word(&H6D, &H68, &H69, &H74, mhltPos, iPodiTuneDBMemo)
         For i = 1 To numberOfFile - 1
             Filehead(i) = FindHead_Word(&H6D, &H68, &H69, &H74, Filehead(i - 1) + 1, iPodiTuneDBMemo)
         Next
@@ -362,8 +362,8 @@ Module iPodFunc1
     End Function
 
     Public Function GetiPodPlayList(ByRef inputArray() As Byte, ByRef OutputArray() As iPodPlayList) As Integer
-        Dim mhlp_pos As Long, i As Integer, j As Long, playLinumber As Long
-        Dim mhyp_pos As Long, mhod_pos As Long, mhyp_tmp_pos As Long
+        Dim mhlp_pos As Long, i As Integer, j As Long, nameLength As Long
+        Dim mhyp_pos As Long, mhod_pos As Long, mhip_pos As Long
 
         mhlp_pos = FindHead_Word(&H6D, &H68, &H6C, &H70, 1, inputArray)
         If mhlp_pos = 0 Then
@@ -384,8 +384,8 @@ Module iPodFunc1
             mhyp_pos = FindHead_Word(&H6D, &H68, &H79, &H70, tempMemLocation, inputArray)
             ' The first sub-record after the playlist header supplies the list name.
             mhod_pos = FindHead_Word(&H6D, &H68, &H6F, &H64, mhyp_pos, inputArray)
-            playLinumber = CLng(Val(ReadiTunesDBByteFormMemeo(inputArray, 1, mhod_pos + 28, 4)))
-            OutputArray(i - 1).PlayListName = ReadiTunesDBByteFormMemeo(inputArray, 2, mhod_pos + 40, playLinumber)
+            nameLength = CLng(Val(ReadiTunesDBByteFormMemeo(inputArray, 1, mhod_pos + 28, 4)))
+            OutputArray(i - 1).PlayListName = ReadiTunesDBByteFormMemeo(inputArray, 2, mhod_pos + 40, nameLength)
             OutputArray(i - 1).PlayListType = CInt(Val(ReadiTunesDBByteFormMemeo(inputArray, 1, mhyp_pos + 20, 1)))
             OutputArray(i - 1).PodcastPlayListFlag = CInt(Val(ReadiTunesDBByteFormMemeo(inputArray, 1, mhyp_pos + 42, 1)))
 
@@ -398,22 +398,22 @@ Module iPodFunc1
             End If
 
 
-            mhyp_tmp_pos = mhyp_pos
+            mhip_pos = mhyp_pos
             For j = 0 To OutputArray(i - 1).PlayListItemCount - 1
-                mhyp_tmp_pos = FindHead_Word(&H6D, &H68, &H69, &H70, mhyp_tmp_pos + 4, inputArray)
+                mhip_pos = FindHead_Word(&H6D, &H68, &H69, &H70, mhip_pos + 4, inputArray)
                 If OutputArray(i - 1).PodcastPlayListFlag = 1 Then
-                    If (Val(ReadiTunesDBByteFormMemeo(inputArray, 1, mhyp_tmp_pos + 16, 2))) = 0 Then
-                        OutputArray(i - 1).PlayListItemIndex = OutputArray(i - 1).PlayListItemIndex + Trim$(CStr(CLng(ReadiTunesDBByteFormMemeo(inputArray, 1, mhyp_tmp_pos + 24, 4)))) + " "
+                    If (Val(ReadiTunesDBByteFormMemeo(inputArray, 1, mhip_pos + 16, 2))) = 0 Then
+                        OutputArray(i - 1).PlayListItemIndex = OutputArray(i - 1).PlayListItemIndex + Trim$(CStr(CLng(ReadiTunesDBByteFormMemeo(inputArray, 1, mhip_pos + 24, 4)))) + " "
                     End If
 
-                    mhyp_tmp_pos = FindHead_Word(&H6D, &H68, &H69, &H70, mhyp_tmp_pos + 4, inputArray)
-                    If (Val(ReadiTunesDBByteFormMemeo(inputArray, 1, mhyp_tmp_pos + 16, 2))) = 0 Then
-                        OutputArray(i - 1).PlayListItemIndex = OutputArray(i - 1).PlayListItemIndex + Trim$(CStr(CLng(ReadiTunesDBByteFormMemeo(inputArray, 1, mhyp_tmp_pos + 24, 4)))) + " "
+                    mhip_pos = FindHead_Word(&H6D, &H68, &H69, &H70, mhip_pos + 4, inputArray)
+                    If (Val(ReadiTunesDBByteFormMemeo(inputArray, 1, mhip_pos + 16, 2))) = 0 Then
+                        OutputArray(i - 1).PlayListItemIndex = OutputArray(i - 1).PlayListItemIndex + Trim$(CStr(CLng(ReadiTunesDBByteFormMemeo(inputArray, 1, mhip_pos + 24, 4)))) + " "
                     End If
                 Else
                     ' Item IDs build up as space-separated text with a trailing space, such as "5
                     ' 9 ".
-                    OutputArray(i - 1).PlayListItemIndex = OutputArray(i - 1).PlayListItemIndex + Trim$(CStr(CLng(ReadiTunesDBByteFormMemeo(inputArray, 1, mhyp_tmp_pos + 24, 4)))) + " "
+                    OutputArray(i - 1).PlayListItemIndex = OutputArray(i - 1).PlayListItemIndex + Trim$(CStr(CLng(ReadiTunesDBByteFormMemeo(inputArray, 1, mhip_pos + 24, 4)))) + " "
                 End If
             Next
             ' The next playlist search starts just past this header so the same header is not
