@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 
 Module iPodFunc1
     Public Structure iPodDev
-        Dim DiskLable As String
+        Dim DriveLetter As String
         Dim DevName As String
         Dim iTuneVer As Single
         Dim DevType As String
@@ -22,7 +22,7 @@ Module iPodFunc1
         Dim MediaFileLength As Long
         Dim MediaFileVolume As Integer
         Dim MediaFileID As Long
-        Dim mhitPosion As Long
+        Dim mhitPosition As Long
         Dim AVflag As Integer
     End Structure
 
@@ -107,7 +107,7 @@ Module iPodFunc1
             If FSO.FileExists(Chr(Asc("C") + i) + ":" + sFilePath) = True Then
                 DR = FSO.GetDrive(Chr(Asc("C") + i))
                 If DR.DriveType = DriveTypeConst.Removable Then
-                    iPodDevArray(tempUB).DiskLable = Chr(Asc("C") + i)
+                    iPodDevArray(tempUB).DriveLetter = Chr(Asc("C") + i)
                     iPodDevArray(tempUB).DevName = DR.VolumeName
                     ' tempArray was sized to four bytes, which are decoded little-endian: 13 00 00
                     ' 00 gives 19.
@@ -148,7 +148,7 @@ Module iPodFunc1
     ''' through Val or CInt. TypeFlag 2 decodes UTF-16LE pairs, so 41 00 becomes "A". Any other flag
     ''' returns an empty string.
     ''' </summary>
-    Public Function ReadiTunesDBByteFormMemeo(ByVal iTuneDBMemoArray() As Byte, ByVal TypeFlag As Integer, ByVal offset As Long, ByVal byteLength As Long) As String
+    Public Function ReadiTunesDBByteFromMemo(ByVal iTuneDBMemoArray() As Byte, ByVal TypeFlag As Integer, ByVal offset As Long, ByVal byteLength As Long) As String
         '-----------------------------------------------------
         '-----------TypeFlag--------------------------------------------
         '1 =  A ~ B ~ C ~ D ==> DCBA                               -->HEX 
@@ -175,9 +175,9 @@ Module iPodFunc1
                 Next
         End Select
         If TypeFlag = 1 Then
-            ReadiTunesDBByteFormMemeo = Str(CDbl("&H" & StrTempString))
+            ReadiTunesDBByteFromMemo = Str(CDbl("&H" & StrTempString))
         Else
-            ReadiTunesDBByteFormMemeo = StrTempString
+            ReadiTunesDBByteFromMemo = StrTempString
         End If
         On Error GoTo 0
     End Function
@@ -255,7 +255,7 @@ Module iPodFunc1
         Next
     End Function
 
-    Public Function GetAllMeadiaFileFromiPod(ByRef iPodFileList() As iPodFileDB, ByRef iPodiTuneDBMemo() As Byte) As Boolean
+    Public Function GetAllMediaFileFromiPod(ByRef iPodFileList() As iPodFileDB, ByRef iPodiTuneDBMemo() As Byte) As Boolean
         Dim fail As Boolean, i As Integer
         Dim numberOfFile As Long, Filehead() As Long
 
@@ -265,7 +265,7 @@ Module iPodFunc1
         Dim mhltPos As Long
         mhltPos = FindHead_Word(&H6D, &H68, &H6C, &H74, 1, iPodiTuneDBMemo)
         ' The track count sits 8 bytes past the list header.
-        numberOfFile = CLng(Val(ReadiTunesDBByteFormMemeo(iPodiTuneDBMemo, 1, mhltPos + 8, 4)))
+        numberOfFile = CLng(Val(ReadiTunesDBByteFromMemo(iPodiTuneDBMemo, 1, mhltPos + 8, 4)))
         If numberOfFile <= 0 Then
             fail = False
         End If
@@ -292,7 +292,7 @@ Module iPodFunc1
         If Err.Number <> 0 Then
             fail = False
         End If
-        GetAllMeadiaFileFromiPod = fail
+        GetAllMediaFileFromiPod = fail
         On Error GoTo 0
     End Function
 
@@ -301,20 +301,20 @@ Module iPodFunc1
         Dim sublengthInt As Integer, j As Integer, dataStartTagPos As Long
         ' Offsets are counted from the start of the track record. Each is a little-endian 4-byte
         ' value except the one-byte AVflag at +177.
-        FileArr.MediaFilesize = CLng(Val(ReadiTunesDBByteFormMemeo(arr, 1, mhit_pos + 36, 4)))
-        FileArr.MediaFileID = CLng(Val(ReadiTunesDBByteFormMemeo(arr, 1, mhit_pos + 16, 4)))
-        FileArr.MediaFileVolume = CInt(Val(ReadiTunesDBByteFormMemeo(arr, 1, mhit_pos + 64, 4)))
-        FileArr.MediaFileLength = CLng(Val(ReadiTunesDBByteFormMemeo(arr, 1, mhit_pos + 40, 4)))
+        FileArr.MediaFilesize = CLng(Val(ReadiTunesDBByteFromMemo(arr, 1, mhit_pos + 36, 4)))
+        FileArr.MediaFileID = CLng(Val(ReadiTunesDBByteFromMemo(arr, 1, mhit_pos + 16, 4)))
+        FileArr.MediaFileVolume = CInt(Val(ReadiTunesDBByteFromMemo(arr, 1, mhit_pos + 64, 4)))
+        FileArr.MediaFileLength = CLng(Val(ReadiTunesDBByteFromMemo(arr, 1, mhit_pos + 40, 4)))
         ' Only a stored value of exactly 1 counts as visible.
-        If Val(ReadiTunesDBByteFormMemeo(arr, 1, mhit_pos + 20, 4)) = 1 Then
+        If Val(ReadiTunesDBByteFromMemo(arr, 1, mhit_pos + 20, 4)) = 1 Then
             FileArr.FileVisible = True
         Else
             FileArr.FileVisible = False
         End If
 
-        FileArr.AVflag = CInt(Val(ReadiTunesDBByteFormMemeo(arr, 1, mhit_pos + 177, 1)))
+        FileArr.AVflag = CInt(Val(ReadiTunesDBByteFromMemo(arr, 1, mhit_pos + 177, 1)))
 
-        Dim subNumberInt As Integer = CInt(Val(ReadiTunesDBByteFormMemeo(arr, 1, mhit_pos + 12, 4)))
+        Dim subNumberInt As Integer = CInt(Val(ReadiTunesDBByteFromMemo(arr, 1, mhit_pos + 12, 4)))
         dataStartTagPos = mhit_pos
         For j = 1 To subNumberInt
             ' mhod tag has 7 main kind
@@ -322,43 +322,43 @@ Module iPodFunc1
             ' Each sub-record keeps its type at +12, its text length in bytes at +28 and UTF-16
             ' text from +40. Types not listed are skipped but still move the search position
             ' forward.
-            Select Case CInt(ReadiTunesDBByteFormMemeo(arr, 1, dataStartTagPos + 12, 4))
+            Select Case CInt(ReadiTunesDBByteFromMemo(arr, 1, dataStartTagPos + 12, 4))
                 Case 1
-                    sublengthInt = CInt(ReadiTunesDBByteFormMemeo(arr, 1, dataStartTagPos + 28, 4))
-                    FileArr.MediaFilename = ReadiTunesDBByteFormMemeo(arr, 2, dataStartTagPos + 40, sublengthInt)
+                    sublengthInt = CInt(ReadiTunesDBByteFromMemo(arr, 1, dataStartTagPos + 28, 4))
+                    FileArr.MediaFilename = ReadiTunesDBByteFromMemo(arr, 2, dataStartTagPos + 40, sublengthInt)
                     FileArr.MediaFilename = DoSpecialChar(FileArr.MediaFilename)
                 Case 2
-                    sublengthInt = CInt(ReadiTunesDBByteFormMemeo(arr, 1, dataStartTagPos + 28, 4))
-                    FileArr.iPodStoreFileName = ReadiTunesDBByteFormMemeo(arr, 2, dataStartTagPos + 40, sublengthInt)
+                    sublengthInt = CInt(ReadiTunesDBByteFromMemo(arr, 1, dataStartTagPos + 28, 4))
+                    FileArr.iPodStoreFileName = ReadiTunesDBByteFromMemo(arr, 2, dataStartTagPos + 40, sublengthInt)
                     ' The stored path uses colons as separators. They become backslashes so the
                     ' path can be appended to a drive prefix, as ":A:B.mp3" becomes "\A\B.mp3". It
                     ' is not passed through DoSpecialChar, which would strip those separators.
                     FileArr.iPodStoreFileName = Replace(FileArr.iPodStoreFileName, ":", "\")
                 Case 3
-                    sublengthInt = CInt(ReadiTunesDBByteFormMemeo(arr, 1, dataStartTagPos + 28, 4))
-                    FileArr.Album = ReadiTunesDBByteFormMemeo(arr, 2, dataStartTagPos + 40, sublengthInt)
+                    sublengthInt = CInt(ReadiTunesDBByteFromMemo(arr, 1, dataStartTagPos + 28, 4))
+                    FileArr.Album = ReadiTunesDBByteFromMemo(arr, 2, dataStartTagPos + 40, sublengthInt)
                     FileArr.Album = DoSpecialChar(FileArr.Album)
                 Case 4
-                    sublengthInt = CInt(ReadiTunesDBByteFormMemeo(arr, 1, dataStartTagPos + 28, 4))
-                    FileArr.Artist = ReadiTunesDBByteFormMemeo(arr, 2, dataStartTagPos + 40, sublengthInt)
+                    sublengthInt = CInt(ReadiTunesDBByteFromMemo(arr, 1, dataStartTagPos + 28, 4))
+                    FileArr.Artist = ReadiTunesDBByteFromMemo(arr, 2, dataStartTagPos + 40, sublengthInt)
                     FileArr.Artist = DoSpecialChar(FileArr.Artist)
                 Case 5
-                    sublengthInt = CInt(ReadiTunesDBByteFormMemeo(arr, 1, dataStartTagPos + 28, 4))
-                    FileArr.Genre = ReadiTunesDBByteFormMemeo(arr, 2, dataStartTagPos + 40, sublengthInt)
+                    sublengthInt = CInt(ReadiTunesDBByteFromMemo(arr, 1, dataStartTagPos + 28, 4))
+                    FileArr.Genre = ReadiTunesDBByteFromMemo(arr, 2, dataStartTagPos + 40, sublengthInt)
                     FileArr.Genre = DoSpecialChar(FileArr.Genre)
                 Case 6
-                    sublengthInt = CInt(ReadiTunesDBByteFormMemeo(arr, 1, dataStartTagPos + 28, 4))
-                    FileArr.MediaFiletype = ReadiTunesDBByteFormMemeo(arr, 2, dataStartTagPos + 40, sublengthInt)
+                    sublengthInt = CInt(ReadiTunesDBByteFromMemo(arr, 1, dataStartTagPos + 28, 4))
+                    FileArr.MediaFiletype = ReadiTunesDBByteFromMemo(arr, 2, dataStartTagPos + 40, sublengthInt)
                     FileArr.MediaFiletype = DoSpecialChar(FileArr.MediaFiletype)
                 Case 12
-                    sublengthInt = CInt(ReadiTunesDBByteFormMemeo(arr, 1, dataStartTagPos + 28, 4))
-                    FileArr.Composer = ReadiTunesDBByteFormMemeo(arr, 2, dataStartTagPos + 40, sublengthInt)
+                    sublengthInt = CInt(ReadiTunesDBByteFromMemo(arr, 1, dataStartTagPos + 28, 4))
+                    FileArr.Composer = ReadiTunesDBByteFromMemo(arr, 2, dataStartTagPos + 40, sublengthInt)
                     FileArr.Composer = DoSpecialChar(FileArr.Composer)
             End Select
         Next
     End Function
 
-    Public Function GetFileDetialFromiPodArray(ByRef inputArray() As iPodFileDB, ByRef OutputArray() As iPodFileDB, ByVal SeekType As Integer) As Boolean
+    Public Function GetFileDetailFromiPodArray(ByRef inputArray() As iPodFileDB, ByRef OutputArray() As iPodFileDB, ByVal SeekType As Integer) As Boolean
     End Function
 
     Public Function GetiPodPlayList(ByRef inputArray() As Byte, ByRef OutputArray() As iPodPlayList) As Integer
@@ -371,7 +371,7 @@ Module iPodFunc1
             Return 0
         End If
 
-        Dim PlayListNumber As Long = CLng(Val(ReadiTunesDBByteFormMemeo(inputArray, 1, mhlp_pos + 8, 4.0#)))
+        Dim PlayListNumber As Long = CLng(Val(ReadiTunesDBByteFromMemo(inputArray, 1, mhlp_pos + 8, 4.0#)))
         ' A count of one or less is reported as no playlists and leaves OutputArray untouched.
         If PlayListNumber > 1 Then
             ReDim OutputArray(PlayListNumber - 1)
@@ -384,17 +384,17 @@ Module iPodFunc1
             mhyp_pos = FindHead_Word(&H6D, &H68, &H79, &H70, tempMemLocation, inputArray)
             ' The first sub-record after the playlist header supplies the list name.
             mhod_pos = FindHead_Word(&H6D, &H68, &H6F, &H64, mhyp_pos, inputArray)
-            nameLength = CLng(Val(ReadiTunesDBByteFormMemeo(inputArray, 1, mhod_pos + 28, 4)))
-            OutputArray(i - 1).PlayListName = ReadiTunesDBByteFormMemeo(inputArray, 2, mhod_pos + 40, nameLength)
-            OutputArray(i - 1).PlayListType = CInt(Val(ReadiTunesDBByteFormMemeo(inputArray, 1, mhyp_pos + 20, 1)))
-            OutputArray(i - 1).PodcastPlayListFlag = CInt(Val(ReadiTunesDBByteFormMemeo(inputArray, 1, mhyp_pos + 42, 1)))
+            nameLength = CLng(Val(ReadiTunesDBByteFromMemo(inputArray, 1, mhod_pos + 28, 4)))
+            OutputArray(i - 1).PlayListName = ReadiTunesDBByteFromMemo(inputArray, 2, mhod_pos + 40, nameLength)
+            OutputArray(i - 1).PlayListType = CInt(Val(ReadiTunesDBByteFromMemo(inputArray, 1, mhyp_pos + 20, 1)))
+            OutputArray(i - 1).PodcastPlayListFlag = CInt(Val(ReadiTunesDBByteFromMemo(inputArray, 1, mhyp_pos + 42, 1)))
 
             If OutputArray(i - 1).PodcastPlayListFlag = 1 Then
                 ' Podcast lists store twice the item count here. Each step below reads two item
                 ' records and keeps only those whose 2-byte field at +16 is zero.
-                OutputArray(i - 1).PlayListItemCount = CLng(Val(ReadiTunesDBByteFormMemeo(inputArray, 1, mhyp_pos + 16, 4)) / 2)
+                OutputArray(i - 1).PlayListItemCount = CLng(Val(ReadiTunesDBByteFromMemo(inputArray, 1, mhyp_pos + 16, 4)) / 2)
             Else
-                OutputArray(i - 1).PlayListItemCount = CLng(Val(ReadiTunesDBByteFormMemeo(inputArray, 1, mhyp_pos + 16, 4)))
+                OutputArray(i - 1).PlayListItemCount = CLng(Val(ReadiTunesDBByteFromMemo(inputArray, 1, mhyp_pos + 16, 4)))
             End If
 
 
@@ -402,18 +402,18 @@ Module iPodFunc1
             For j = 0 To OutputArray(i - 1).PlayListItemCount - 1
                 mhip_pos = FindHead_Word(&H6D, &H68, &H69, &H70, mhip_pos + 4, inputArray)
                 If OutputArray(i - 1).PodcastPlayListFlag = 1 Then
-                    If (Val(ReadiTunesDBByteFormMemeo(inputArray, 1, mhip_pos + 16, 2))) = 0 Then
-                        OutputArray(i - 1).PlayListItemIndex = OutputArray(i - 1).PlayListItemIndex + Trim$(CStr(CLng(ReadiTunesDBByteFormMemeo(inputArray, 1, mhip_pos + 24, 4)))) + " "
+                    If (Val(ReadiTunesDBByteFromMemo(inputArray, 1, mhip_pos + 16, 2))) = 0 Then
+                        OutputArray(i - 1).PlayListItemIndex = OutputArray(i - 1).PlayListItemIndex + Trim$(CStr(CLng(ReadiTunesDBByteFromMemo(inputArray, 1, mhip_pos + 24, 4)))) + " "
                     End If
 
                     mhip_pos = FindHead_Word(&H6D, &H68, &H69, &H70, mhip_pos + 4, inputArray)
-                    If (Val(ReadiTunesDBByteFormMemeo(inputArray, 1, mhip_pos + 16, 2))) = 0 Then
-                        OutputArray(i - 1).PlayListItemIndex = OutputArray(i - 1).PlayListItemIndex + Trim$(CStr(CLng(ReadiTunesDBByteFormMemeo(inputArray, 1, mhip_pos + 24, 4)))) + " "
+                    If (Val(ReadiTunesDBByteFromMemo(inputArray, 1, mhip_pos + 16, 2))) = 0 Then
+                        OutputArray(i - 1).PlayListItemIndex = OutputArray(i - 1).PlayListItemIndex + Trim$(CStr(CLng(ReadiTunesDBByteFromMemo(inputArray, 1, mhip_pos + 24, 4)))) + " "
                     End If
                 Else
                     ' Item IDs build up as space-separated text with a trailing space, such as "5
                     ' 9 ".
-                    OutputArray(i - 1).PlayListItemIndex = OutputArray(i - 1).PlayListItemIndex + Trim$(CStr(CLng(ReadiTunesDBByteFormMemeo(inputArray, 1, mhip_pos + 24, 4)))) + " "
+                    OutputArray(i - 1).PlayListItemIndex = OutputArray(i - 1).PlayListItemIndex + Trim$(CStr(CLng(ReadiTunesDBByteFromMemo(inputArray, 1, mhip_pos + 24, 4)))) + " "
                 End If
             Next
             ' The next playlist search starts just past this header so the same header is not

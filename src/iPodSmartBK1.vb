@@ -54,7 +54,7 @@ Partial Public Class iPodSmartBK1
         ReDim iPodDevArray(ipodCount - 1)
         ScaniPod(iPodDevArray)
         For Each dev As iPodDev In iPodDevArray
-            iPodListView.Items.Add(New ListViewItem(New String() {dev.DiskLable, dev.DevName, CStr(dev.iTuneVer)}))
+            iPodListView.Items.Add(New ListViewItem(New String() {dev.DriveLetter, dev.DevName, CStr(dev.iTuneVer)}))
         Next
         StatusLabel.Text = ipodCount & " iPod(s) found."
     End Sub
@@ -66,12 +66,12 @@ Partial Public Class iPodSmartBK1
         If iPodListView.SelectedIndices.Count = 0 Then Exit Sub
         CurrentiPod = iPodDevArray(iPodListView.SelectedIndices(0))
 
-        Dim dbPath As String = CurrentiPod.DiskLable & iTunesDBPath
+        Dim dbPath As String = CurrentiPod.DriveLetter & iTunesDBPath
         Dim iTunesDB() As Byte
         ReDim iTunesDB(CInt(New Scripting.FileSystemObject().GetFile(dbPath).Size) - 1)
         ReadByteFromiTuneDB(dbPath, 1, iTunesDB.Length, iTunesDB)
 
-        If GetAllMeadiaFileFromiPod(iPodFileList, iTunesDB) Then
+        If GetAllMediaFileFromiPod(iPodFileList, iTunesDB) Then
             StatusLabel.Text = ""
         Else
             StatusLabel.Text = "The iTunes database was not read completely."
@@ -120,7 +120,7 @@ Partial Public Class iPodSmartBK1
         End If
         For Each item As ListViewItem In TrackListView.CheckedItems
             Dim track As iPodFileDB = iPodFileList(item.Index)
-            Dim written As String = CopyiPodFile(CurrentiPod.DiskLable & ":", track.iPodStoreFileName, folder & "\", _
+            Dim written As String = CopyiPodFile(CurrentiPod.DriveLetter & ":", track.iPodStoreFileName, folder & "\", _
                 track.MediaFilename, RuleComboBox.SelectedIndex, TrialVersion)
             If written = "" Then
                 skipped += 1
