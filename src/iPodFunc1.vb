@@ -48,15 +48,13 @@ Module iPodFunc1
     Public Const TrialLimitNumber As Integer = 20
 
     Public Function GetiPodNumber() As Integer
-        Dim FSO As New FileSystemObject, ipodCount As Integer, i As Integer, DR As Drive, sFilePath As String
-
-        sFilePath = "\iPod_Control\iTunes\itunesdb"
+        Dim FSO As New FileSystemObject, ipodCount As Integer, i As Integer, DR As Drive
 
         ipodCount = 0
         ' Checks drive letters D through Z: Chr(Asc("C") + 1) is "D" and Chr(Asc("C") + 23) is
         ' "Z". Only removable drives holding the database file are counted.
         For i = 1 To 23
-            If FSO.FileExists(Chr(Asc("C") + i) + ":" + sFilePath) = True Then
+            If FSO.FileExists(Chr(Asc("C") + i) + iTunesDBPath) = True Then
                 DR = FSO.GetDrive(Chr(Asc("C") + i))
                 If DR.DriveType = DriveTypeConst.Removable Then
                     ipodCount = ipodCount + 1
@@ -98,22 +96,20 @@ Module iPodFunc1
     ''' filled from index 0 in drive-letter order.
     ''' </summary>
     Public Sub ScaniPod(ByRef iPodDevArray() As iPodDev)
-        Dim FSO As New FileSystemObject, DR As Drive, sFilePath As String, i As Integer, tempArray() As Byte
+        Dim FSO As New FileSystemObject, DR As Drive, i As Integer, tempArray() As Byte
         ReDim tempArray(3)
         Dim ub As Integer = UBound(iPodDevArray), tempUB As Integer = 0
 
-        sFilePath = "\iPod_Control\iTunes\itunesdb"
         For i = 1 To 23
-            If FSO.FileExists(Chr(Asc("C") + i) + ":" + sFilePath) = True Then
+            If FSO.FileExists(Chr(Asc("C") + i) + iTunesDBPath) = True Then
                 DR = FSO.GetDrive(Chr(Asc("C") + i))
                 If DR.DriveType = DriveTypeConst.Removable Then
                     iPodDevArray(tempUB).DriveLetter = Chr(Asc("C") + i)
                     iPodDevArray(tempUB).DevName = DR.VolumeName
                     ' tempArray was sized to four bytes, which are decoded little-endian: 13 00 00
                     ' 00 gives 19.
-                    ReadByteFromiTuneDB((Chr(Asc("C") + i)) + ":" + sFilePath, 17, 4, tempArray)
-                    Dim tempNumber As Double = ChangeByteToVal(tempArray)
-                    iPodDevArray(tempUB).iTuneVer = tempNumber
+                    ReadByteFromiTuneDB(Chr(Asc("C") + i) + iTunesDBPath, 17, 4, tempArray)
+                    iPodDevArray(tempUB).iTuneVer = ChangeByteToVal(tempArray)
                     tempUB += 1
                 End If
             End If
@@ -371,7 +367,7 @@ Module iPodFunc1
             Return 0
         End If
 
-        Dim PlayListNumber As Long = CLng(Val(ReadiTunesDBByteFromMemo(inputArray, 1, mhlp_pos + 8, 4.0#)))
+        Dim PlayListNumber As Long = CLng(Val(ReadiTunesDBByteFromMemo(inputArray, 1, mhlp_pos + 8, 4)))
         ' A count of one or less is reported as no playlists and leaves OutputArray untouched.
         If PlayListNumber > 1 Then
             ReDim OutputArray(PlayListNumber - 1)
